@@ -382,6 +382,20 @@ Public Class Form1
 
     End Sub
 
+    Private Sub Set_GradeTable(ByVal cmd() As String)
+        'ALLDATA	順位A..E	累積進度A..E
+        'サーバーからの返信内容を成績一覧表にいれる
+
+        For i As Integer = 0 To NoGroup - 1
+            Me.Invoke(New iDGVDelegate(AddressOf Set_iDGV), 0, i, DataGridView2, Integer.Parse(cmd(i + 1)))
+            Me.Invoke(New iDGVDelegate(AddressOf Set_iDGV), 1, i, DataGridView2, Integer.Parse(cmd(i + 1 + NoGroup)))
+        Next
+
+        Me.Invoke(New DGVHeaderDelegate(AddressOf Set_DGVheader), 1, DataGridView2, "累積進度")
+        Me.Invoke(New DGVMethodDelegate(AddressOf DataGridView2.AutoResizeRowHeadersWidth), DataGridViewRowHeadersWidthSizeMode.AutoSizeToAllHeaders)
+
+    End Sub
+
 
     '==========ユーティリティープロシージャー群========
     Private Sub ClEndSession()
