@@ -598,11 +598,12 @@ Public Class Form1
         Else
 
             Try
+                ' This records the choice at the current trial index before it is sent, because
+                ' PRGRSS for the same trial can arrive at once and Set_ProgressTable reads it back
+                ' into row 0.
+                StepData(0, TrialCounter) = Integer.Parse(stepno)
                 ClWriter.WriteLine("STEP" + vbTab + ClassNO + vbTab + GroupName + vbTab + stepno)
                 Log_SystemData("Send>STEP" + vbTab + ClassNO + vbTab + GroupName + vbTab + stepno)
-                ' This records the choice at the current trial index. Set_ProgressTable later
-                ' reads it back into row 0 when PRGRSS for the same trial arrives.
-                StepData(0, TrialCounter) = Integer.Parse(stepno)
                 ' The button stays off until the next PRGRSS or CHTEND re-enables it, which allows
                 ' one choice per trial.
                 btnStep.Enabled = False
