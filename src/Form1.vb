@@ -26,6 +26,7 @@ Public Class Form1
     Dim ClReader As System.IO.StreamReader
     Dim ClWriter As System.IO.StreamWriter
     Dim ClThread As System.Threading.Thread
+    Dim ClEnding As Boolean  'ClEndSessionによる切断中
 
 
     'LogFile関係
@@ -35,6 +36,12 @@ Public Class Form1
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Initialize_Form()
         Connect_Server()
+
+    End Sub
+
+    Private Sub Form1_FormClosed(ByVal sender As System.Object, ByVal e As System.Windows.Forms.FormClosedEventArgs) Handles Me.FormClosed
+        ClEndSession()
+        Output_Syslog()
 
     End Sub
 
@@ -189,6 +196,8 @@ Public Class Form1
             Exit Sub
 
         Catch ex As Exception
+            ' A socket closed by ClEndSession ends the session quietly: the form is closing.
+            If (ClEnding) Then Exit Sub
             ' The dialog and Close must be marshalled to the UI thread, because this method is not
             ' running on it.
             Me.Invoke(New MsgDelegate(AddressOf MessageBox.Show), Me, "通信システムエラー" + ex.Message, "System Error", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -402,6 +411,7 @@ Public Class Form1
 
         ' The socket may never have been created if Connect_Server failed before assigning it.
         If (IsNothing(ClSocket) = False) Then
+            ClEnding = True
             ClSocket.Close()
         End If
 
