@@ -8,7 +8,7 @@ Public Class Harness
 
     Public Form As Form1
     Public ReadOnly Captions As New List(Of String)
-    Public Client As System.Net.Sockets.TcpClient
+    Private Client As System.Net.Sockets.TcpClient
     Private ReadOnly Listener As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0)
     Private Reader As StreamReader
     Private Writer As StreamWriter
