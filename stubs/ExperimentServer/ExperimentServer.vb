@@ -130,16 +130,17 @@ Module ExperimentServer
         Next
 
         Trials(classNo) += 1
+        Dim chat As Boolean = Array.IndexOf(ChatAfter, Trials(classNo)) >= 0
         For Each m As Client In group
             Send(m, alldata)
             If Trials(classNo) = NoTrial Then
                 Send(m, "EXEND")
-            ElseIf Array.IndexOf(ChatAfter, Trials(classNo)) >= 0 Then
+            ElseIf chat Then
                 Send(m, "CHTSTART")
             End If
         Next
 
-        If Array.IndexOf(ChatAfter, Trials(classNo)) >= 0 Then
+        If chat Then
             Dim t As New System.Threading.Thread(
                 Sub()
                     System.Threading.Thread.Sleep(ChatSeconds * 1000)
