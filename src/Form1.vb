@@ -87,8 +87,8 @@ Public Class Form1
         '接続情報をファイルより獲得
 
         Get_IPPort(t_ClHostNm, t_ClPortNo)
-        ' A port of 0 means Get_IPPort found no PortNo line or could not read the file, and End
-        ' terminates the process at once.
+        ' A port of 0 means Get_IPPort found no PortNo line, could not read the file or found a
+        ' PortNo value that is not a number, and End terminates the process at once.
         If (t_ClPortNo = 0) Then
             'エラー処理　設定ファイルに対するエラー処理を行う。
             End
@@ -473,6 +473,12 @@ Public Class Form1
 
         Catch ex As System.UnauthorizedAccessException
             System.Windows.Forms.MessageBox.Show("ファイルのアクセス権がありません" _
+                , "ファイルエラー" _
+                , System.Windows.Forms.MessageBoxButtons.OK _
+                , System.Windows.Forms.MessageBoxIcon.Error)
+
+        Catch ex As System.Exception When TypeOf ex Is System.FormatException OrElse TypeOf ex Is System.OverflowException
+            System.Windows.Forms.MessageBox.Show("ポート番号が不正です" _
                 , "ファイルエラー" _
                 , System.Windows.Forms.MessageBoxButtons.OK _
                 , System.Windows.Forms.MessageBoxIcon.Error)

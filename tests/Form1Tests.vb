@@ -8,6 +8,12 @@ Public Class Form1Tests
             Dim f As Form1 = h.Form
             Assert.Equal(New Boolean() {True, False, False},
                          h.Ui(Function() New Boolean() {f.btnEntry.Enabled, f.btnStep.Enabled, f.btnMessage.Enabled}))
+            ' A PortNo that is not a number is a file error, and leaves the port at 0, so that the start ends.
+            File.WriteAllText("IPPort.txt", "IPAddress=localhost" + vbCrLf + "PortNo=5000O" + vbCrLf)
+            Dim args As Object() = {"", -1}
+            h.Run(Sub() GetType(Form1).GetMethod("Get_IPPort", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, args))
+            Assert.Contains("ファイルエラー", h.Captions)
+            Assert.Equal(0, args(1))
         End Using
     End Sub
 
